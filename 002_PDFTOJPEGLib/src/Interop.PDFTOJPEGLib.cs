@@ -6,6 +6,21 @@ namespace PDFTOJPEGLib
     using System.Runtime.InteropServices;
     using System.Runtime.InteropServices.ComTypes;
 
+    [ComImport, Guid("CBEF82F7-DDB3-46E7-82B1-348AF26F8188"), InterfaceType((short) 2), TypeLibType((short) 0x1000)]
+    public interface _DPdftojpegEvents
+    {
+    }
+
+    [ComVisible(false), TypeLibType((short) 0x10), ComEventInterface(typeof(_DPdftojpegEvents), typeof(_DPdftojpegEvents_EventProvider))]
+    public interface _DPdftojpegEvents_Event
+    {
+    }
+
+    [ComImport, Guid("066FB7DA-505E-4331-AE11-43311614AE88"), CoClass(typeof(PdftojpegClass))]
+    public interface Pdftojpeg : _DPdftojpeg, _DPdftojpegEvents_Event
+    {
+    }
+
     [TypeLibType(TypeLibTypeFlags.FHidden), ClassInterface(ClassInterfaceType.None)]
     public sealed class _DPdftojpegEvents_SinkHelper : _DPdftojpegEvents
     {
