@@ -169,9 +169,20 @@ namespace example
             int pagebreak = 1;
 
             // Unlike the image conversions, this needs no id or MFree, because it takes the input
-            // path and password directly; its return value is ignored, so the message appears even
-            // if extraction fails.
-            MExtractText(infile, "password", outfile, mode, pagebreak);
+            // path and password directly; it fails with the same -1 and -2 as MLoad.
+            int res = MExtractText(infile, "password", outfile, mode, pagebreak);
+            if (res == -1)
+            {
+                MessageBox.Show("PDF file unexist or damaged!");
+                return;
+            }
+
+            if (res == -2)
+            {
+                MessageBox.Show("PDF file is restricted!");
+                return;
+            }
+
             MessageBox.Show("Convert finished!");
         }
     }

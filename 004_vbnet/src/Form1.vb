@@ -109,7 +109,14 @@ Public Class Form1
         Dim txtfile As String = Application.StartupPath & "\output.txt"     '指定输出文件目录 / The path of output text file
 
         ' Takes the file path directly instead of a handle from XLoad.
-        AxPdftojpeg.XExtractText(pdf, "password", txtfile, 1, 1)
+        Select Case AxPdftojpeg.XExtractText(pdf, "password", txtfile, 1, 1)
+            Case -1
+                MsgBox("PDF file unexist or damaged!")
+                Exit Sub
+            Case -2
+                MsgBox("PDF file is restricted!")
+                Exit Sub
+        End Select
 
         MsgBox("Convert finished!")
     End Sub

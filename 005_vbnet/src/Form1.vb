@@ -154,7 +154,14 @@ Public Class Form1
         Dim pagebreak As Integer = 1
 
         ' This call takes file paths instead of a handle, so MFree is not called.
-        MExtractText(infile, password, outfile, mode, pagebreak)
+        Select Case MExtractText(infile, password, outfile, mode, pagebreak)
+            Case -1
+                MsgBox("PDF file unexist or damaged!")
+                Return
+            Case -2
+                MsgBox("PDF file is restricted!")
+                Return
+        End Select
 
         MsgBox("Convert finished!")
     End Sub
