@@ -11,15 +11,15 @@ Public Class Form1
     ''' Writes one watermarked JPEG per page of test.pdf into the output folder.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim top As Integer, left As Integer, width As Integer, height As Integer, red As Integer, green As Integer, blue As Integer
-        Dim c, pages, counts As Integer
+        Dim width As Integer, height As Integer, fontcolor As Integer, isbold As Integer, isitalic As Integer
+        Dim c, pages, id As Integer
         Dim pdf As String = Application.StartupPath & "\test.pdf" 'The path of PDF file
         Dim outputPath As String = Application.StartupPath & "\output\" 'The path of output files
 
         ' The return value is the document handle used by every later call; only -1 and -2 are
         ' treated as failure here.
-        counts = AxPdftojpeg.XLoad(pdf, "")     'Load the PDF file
-        Select Case counts
+        id = AxPdftojpeg.XLoad(pdf, "")     'Load the PDF file
+        Select Case id
             Case -1
                 MsgBox("PDF file unexist or damaged!")
                 Exit Sub
@@ -32,27 +32,27 @@ Public Class Form1
         'XSetParam(mDocument As Integer, xPath As String, imageFormat As Integer, colorType As Integer, JpegColor As Integer, 
         'XQuality As Integer, Transparent As Integer,JpegBgColor As Integer, IsRotate As Integer, ImageWidth As Integer, 
         'ImageHeight As Integer,xDpi As Integer, yDpi As Integer)
-        AxPdftojpeg.XSetParam(counts, outputPath, IMAGE_FORMAT_JPG, 24, JPEG_PROGRESSIVE, 75, 0, 0, 0, 0, 0, 96, 96)
+        AxPdftojpeg.XSetParam(id, outputPath, IMAGE_FORMAT_JPG, 24, JPEG_PROGRESSIVE, 75, 0, 0, 0, 0, 0, 96, 96)
 
         'Set the watermark
-        red = 255
-        green = 0
-        blue = 1
+        fontcolor = 255
+        isbold = 0
+        isitalic = 1
         Dim str As String = "Watermark"
         Dim font As String = "Arial"
         Dim fontsize As Integer = 16
-        Dim transparent As Integer = 2
+        Dim position As Integer = 2
         ' Applied to the same handle before any page is encoded.
-        AxPdftojpeg.XSetWatermark(counts, str, font, fontsize, red, green, blue, 1, transparent, 0, 0)
+        AxPdftojpeg.XSetWatermark(id, str, font, fontsize, fontcolor, isbold, isitalic, 1, position, 0, 0)
 
         'Set progressbar
-        pages = AxPdftojpeg.XGetCount(counts)
+        pages = AxPdftojpeg.XGetCount(id)
 
         'Convert process
         For c = 1 To pages
-            width = AxPdftojpeg.XGetWidth(counts, c)
-            height = AxPdftojpeg.XGetHeight(counts, c)
-            AxPdftojpeg.XEncode(counts, c)  'Convert
+            width = AxPdftojpeg.XGetWidth(id, c)
+            height = AxPdftojpeg.XGetHeight(id, c)
+            AxPdftojpeg.XEncode(id, c)  'Convert
             ' Percent of pages done, e.g. page 3 of 7 gives 300 / 7 = 42.86, rounded to 43; the
             ' last page always gives 100. With zero pages the loop body never runs, so there is no
             ' division by zero.
@@ -60,7 +60,7 @@ Public Class Form1
         Next
 
         ' Released only after the loop, since every call above uses this handle.
-        AxPdftojpeg.XFree(counts)
+        AxPdftojpeg.XFree(id)
         MsgBox("Convert finished!")
     End Sub
 
@@ -68,13 +68,13 @@ Public Class Form1
     ''' Writes one JPEG 2000 file per page, each given its own name through XEncodeEx.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim counts As Integer, i As Integer, j As Integer
+        Dim id As Integer, i As Integer, j As Integer
         Dim pdf As String = Application.StartupPath & "\test.pdf"           'The path of PDF file
         Dim outputPath As String = Application.StartupPath & "\output\"     'The path of output files
         Dim filename As String
 
-        counts = AxPdftojpeg.XLoad(pdf, "")     'Load the PDF file
-        Select Case counts
+        id = AxPdftojpeg.XLoad(pdf, "")     'Load the PDF file
+        Select Case id
             Case -1
                 MsgBox("PDF file unexist or damaged!")
                 Exit Sub
@@ -87,20 +87,20 @@ Public Class Form1
         'XSetParam(mDocument As Integer, xPath As String, imageFormat As Integer, colorType As Integer, JpegColor As Integer, 
         'XQuality As Integer, Transparent As Integer,JpegBgColor As Integer, IsRotate As Integer, ImageWidth As Integer, 
         'ImageHeight As Integer,xDpi As Integer, yDpi As Integer)
-        AxPdftojpeg.XSetParam(counts, outputPath, IMAGE_FORMAT_JP2, 24, 0, 75, 0, 0, 90, 800, 600, 120, 120)
+        AxPdftojpeg.XSetParam(id, outputPath, IMAGE_FORMAT_JP2, 24, 0, 75, 0, 0, 90, 800, 600, 120, 120)
 
         'Set progressbar
-        j = AxPdftojpeg.XGetCount(counts)
+        j = AxPdftojpeg.XGetCount(id)
 
         'Convert process
         For i = 1 To j
             ' Str adds a leading space for positive numbers, so page 3 becomes "new_name 3".
             filename = "new_name" & Str(i)
-            AxPdftojpeg.XEncodeEx(counts, i, filename)
+            AxPdftojpeg.XEncodeEx(id, i, filename)
             ProgressBar1.Value = Math.Round(i * 100 / j)
         Next
 
-        AxPdftojpeg.XFree(counts)
+        AxPdftojpeg.XFree(id)
         MsgBox("Convert finished!")
     End Sub
 
