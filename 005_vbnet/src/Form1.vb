@@ -35,7 +35,7 @@ Public Class Form1
 
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim i, j, k, ret As Integer
+        Dim i, ret As Integer
 
         'well get the curent path of application and the current path like this:
         Dim sInputFile As String = Application.StartupPath + "\test.pdf"
@@ -65,16 +65,14 @@ Public Class Form1
         End Select
 
         'add watermark
-        Dim fontsize, fontcolor, isbold, isitalic, isunderline, voffset, hoffset As Integer
+        Dim fontsize, fontcolor, isbold, isitalic, isunderline, position As Integer
         fontsize = 16
         fontcolor = &HFF
         isbold = 0
         isitalic = 1
         isunderline = 1
-        ' voffset goes into the position argument, not into an offset; both offsets are passed as
-        ' 0.
-        voffset = 2
-        MSetWatermark(ret, "Watermark", "Arial", fontsize, fontcolor, isbold, isitalic, isunderline, voffset, 0, 0)
+        position = 2
+        MSetWatermark(ret, "Watermark", "Arial", fontsize, fontcolor, isbold, isitalic, isunderline, position, 0, 0)
 
         'encode all pages
         numberPages = MGetCount(ret)
@@ -101,14 +99,13 @@ Public Class Form1
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim i, j, k, ret As Integer
+        Dim i, ret As Integer
 
         'well get the curent path of application and the current path like this:
         Dim sInputFile As String = Application.StartupPath + "\test.pdf"
         Dim sOutputPath As String = Application.StartupPath + "\output\"
 
         Dim numberPages As Integer
-        Dim pageHeight, pageWidth As Integer
         Dim sFileName As String
 
         Dim thePassword As String = ""
