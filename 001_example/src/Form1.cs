@@ -75,7 +75,7 @@ namespace example
             }
 
 			//set parameter
-            MSetParam(id, outpath, IMAGE_FORMAT_JPG, 24, 1, 75, 0, 0, 0, 0, 0, 96, 96);
+            MSetParam(id, outpath, IMAGE_FORMAT_JPG, 24, JPEG_PROGRESSIVE, 75, 0, 0, 0, 0, 0, 96, 96);
 
 
             //set text watermark...
@@ -100,7 +100,7 @@ namespace example
 				
 				int height = MGetHeight(id, i);
 
-				int res = MEncode(id, i);
+				MEncode(id, i);
 				
 				// Pages are numbered from 1 to count, so the last page gives exactly 100; with 3
 				// pages the bar reads 33, 66, 100. Integer division rounds down, and an empty
@@ -147,7 +147,7 @@ namespace example
                 string fileName = "new_name" + i;
 				
 				//output file name is new_name1.jp2
-				int res = MEncodeEx(id, i,fileName);
+				MEncodeEx(id, i,fileName);
 
                 // The same page-to-percent rule as the JPEG loop: page i of count sets i * 100 /
                 // count, which stays within the bar's default range of 0 to 100.
