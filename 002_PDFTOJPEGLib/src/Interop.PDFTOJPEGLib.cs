@@ -6,12 +6,12 @@ namespace PDFTOJPEGLib
     using System.Runtime.InteropServices;
     using System.Runtime.InteropServices.ComTypes;
 
-    [ComImport, Guid("CBEF82F7-DDB3-46E7-82B1-348AF26F8188"), InterfaceType((short) 2), TypeLibType((short) 0x1000)]
+    [ComImport, Guid("CBEF82F7-DDB3-46E7-82B1-348AF26F8188"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch), TypeLibType(TypeLibTypeFlags.FDispatchable)]
     public interface _DPdftojpegEvents
     {
     }
 
-    [ComVisible(false), TypeLibType((short) 0x10), ComEventInterface(typeof(_DPdftojpegEvents), typeof(_DPdftojpegEvents_EventProvider))]
+    [ComVisible(false), TypeLibType(TypeLibTypeFlags.FHidden), ComEventInterface(typeof(_DPdftojpegEvents), typeof(_DPdftojpegEvents_EventProvider))]
     public interface _DPdftojpegEvents_Event
     {
     }
@@ -49,7 +49,7 @@ namespace PDFTOJPEGLib
             // follows the Guid(byte[]) constructor, so the first three groups are read
             // little-endian.
             Guid tgtGUID = new Guid(new byte[] { 
-                0xf7, 130, 0xef, 0xcb, 0xb3, 0xdd, 0xe7, 70, 130, 0xb1, 0x34, 0x8a, 0xf2, 0x6f, 0x81, 0x88
+                0xf7, 0x82, 0xef, 0xcb, 0xb3, 0xdd, 0xe7, 0x46, 0x82, 0xb1, 0x34, 0x8a, 0xf2, 0x6f, 0x81, 0x88
              });
             // Init must run before any sink is attached, since it resolves the connection point
             // and creates the sink list; the constructor only stores the container.
@@ -74,10 +74,10 @@ namespace PDFTOJPEGLib
     }
 
     /// <summary>
-    /// The interface is dispatch-only (InterfaceType 2), so calls go through IDispatch by DispId,
+    /// The interface is dispatch-only (InterfaceIsIDispatch), so calls go through IDispatch by DispId,
     /// and each DispId must match the component's type library.
     /// </summary>
-    [ComImport, TypeLibType((short) 0x1012), Guid("066FB7DA-505E-4331-AE11-43311614AE88"), InterfaceType((short) 2)]
+    [ComImport, TypeLibType(TypeLibTypeFlags.FDispatchable | TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FCanCreate), Guid("066FB7DA-505E-4331-AE11-43311614AE88"), InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
     public interface _DPdftojpeg
     {
         /// <summary>
@@ -110,7 +110,7 @@ namespace PDFTOJPEGLib
     /// The coclass GUID identifies the registered component; creating an instance fails unless that
     /// class is installed and registered.
     /// </summary>
-    [ComImport, ClassInterface((short) 0), Guid("05B3CC94-A362-4F11-B113-D24FEF0AC742"), TypeLibType((short) 34), ComSourceInterfaces("PDFTOJPEGLib._DPdftojpegEvents\0\0")]
+    [ComImport, ClassInterface(ClassInterfaceType.None), Guid("05B3CC94-A362-4F11-B113-D24FEF0AC742"), TypeLibType(TypeLibTypeFlags.FControl | TypeLibTypeFlags.FCanCreate), ComSourceInterfaces("PDFTOJPEGLib._DPdftojpegEvents\0\0")]
     public class PdftojpegClass : _DPdftojpeg, Pdftojpeg, _DPdftojpegEvents_Event
     {
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall), DispId(1)]
